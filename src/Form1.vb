@@ -578,8 +578,8 @@ Public Class Form1
     ''' </summary>
     Private Sub btnSetupNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetupNext.Click
         ' The log is opened in append mode before any WriteLog call, so earlier runs stay in the
-        ' same file.
-        output = New System.IO.StreamWriter(sLogFile, True)
+        ' same file. It is never closed, so every line is flushed as it is written.
+        output = New System.IO.StreamWriter(sLogFile, True) With {.AutoFlush = True}
         sPRFFile = "mail.prf"
 
         CreateLog()

@@ -77,6 +77,16 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Sub StartSetupWritesTheSetupLog()
+        SetInstallRoot("11.0", stubFolder)
+        StartSetup()
+        Dim log = IO.File.ReadAllText("RPCHTTP.log")
+        Assert.Contains("--- Logging Started ---", log)
+        Assert.Contains("Operating System Version:", log)
+        Assert.Contains("PRF File Generated", log)
+    End Sub
+
+    <Fact>
     Sub StartSetupStopsWhileTheMailClientRuns()
         SetInstallRoot("11.0", stubFolder)
         IO.File.Copy("/bin/sleep", "outlook")
