@@ -4,8 +4,8 @@
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
 stub=$here/stubs/outlook/bin/Debug/net48
-dotnet build "$here/src" -nologo -v q -clp:NoSummary
-dotnet build "$here/stubs/outlook" -nologo -v q -clp:NoSummary
+dotnet build "$here/src" -nologo -v q
+dotnet build "$here/stubs/outlook" -nologo -v q
 # Windows always sets these two; Form1 reads them.
 export TEMP=${TEMP:-${TMPDIR:-/tmp}} USERPROFILE=${USERPROFILE:-$HOME}
 export MONO_REGISTRY_PATH=$here/stubs/outlook/bin/registry

@@ -3,7 +3,7 @@
 # with Mono's registry in tests/bin/Debug/net48/run.
 set -e
 cd "$(dirname "$0")"
-dotnet build tests -nologo -v q -tl:off -clp:NoSummary
+dotnet build tests -nologo -v q
 run=$PWD/tests/bin/Debug/net48/run
 rm -rf "$run" && mkdir -p "$run"
 export USERPROFILE=$run MONO_REGISTRY_PATH=$run/registry
