@@ -401,9 +401,10 @@ Public Class Form1
 
         On Error Resume Next
 
-        ' Writes the closing log lines. The writer itself is left open.
+        ' Writes the closing log lines and closes the writer, so a retry can open the log again.
         WriteLog("--- Logging Complete ---")
         WriteLog("")
+        output.Close()
 
         StatusMIF("", 1)
 
@@ -544,6 +545,7 @@ Public Class Form1
         Catch e As Exception
             ErrInfo = e.Message
         Finally
+            If Not objSubkey Is Nothing Then objSubkey.Close()
             ' Nothing compares equal to "", so an absent value also counts as not found.
             If (ErrInfo = "") And (sAns = "") Then
                 ErrInfo = "No value found for requested registry key"
@@ -578,7 +580,7 @@ Public Class Form1
     ''' </summary>
     Private Sub btnSetupNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetupNext.Click
         ' The log is opened in append mode before any WriteLog call, so earlier runs stay in the
-        ' same file. It is never closed, so every line is flushed as it is written.
+        ' same file. Only EndScript closes it, so every line is flushed as it is written.
         output = New System.IO.StreamWriter(sLogFile, True) With {.AutoFlush = True}
         sPRFFile = "mail.prf"
 
